@@ -1,0 +1,138 @@
+Imports Cylaza.Sysatro.CAS
+Imports Cylaza.Sysatro.CAS.Core
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports System.IO
+Imports System.Text
+
+Public Class IP_dietPendingReport
+    Inherits System.Web.UI.Page
+
+    Protected WithEvents spTitle As System.Web.UI.HtmlControls.HtmlGenericControl
+    Protected WithEvents PrintAreaDiv As System.Web.UI.HtmlControls.HtmlGenericControl
+    Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm
+
+    Dim decimalCount As Decimal
+    Private _genfun As New GenFunction
+
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim objhosit As New HospitalDto
+        Dim objHospitalbll As New Domain.HospitalBLL()
+        Dim criteria As New Cylaza.Sysatro.CAS.Core.Criteria()
+        objhosit = objHospitalbll.Retrieve(criteria)(0)
+        decimalCount = Convert.ToDecimal(objhosit.HospitalDecimal)
+        PrintDietReport()
+
+    End Sub
+
+    Public Function PrintDietReport()
+        Dim dtcnbillview As New DataTable
+        Dim a As String = ""
+        Dim iCount As Integer = 0
+
+        Dim objipAdmissionBLL As New Domain.IPAdmissionBLL
+
+        Dim reportSource As StringBuilder = New StringBuilder()
+        Dim grpSubTotal As Double = 0.0
+        reportSource.Append("")
+
+        Dim objhosit As New HospitalDto
+        Dim objHospitalbll As New Domain.HospitalBLL()
+        Dim criteria As New Cylaza.Sysatro.CAS.Core.Criteria()
+        objhosit = objHospitalbll.Retrieve(criteria)(0)
+
+        Try
+            spTitle.InnerText = ""
+
+            Dim strPath As String = Server.MapPath("~") & "\Html\"
+
+            Dim f As New FileInfo(strPath & "DietPendingReport.htm")
+            Dim s As StreamReader
+            s = f.OpenText()
+            a = Server.HtmlDecode(s.ReadToEnd())
+            s.Close()
+
+            dtcnbillview = objipAdmissionBLL.ipCanteenBillDetails(Request("IpNo"))
+            Dim dtadmitted As DataTable
+            If dtcnbillview.Rows.Count > 0 Then
+                dtadmitted = objipAdmissionBLL.GetPatientInfo(dtcnbillview.Rows(0)("PT_NO").ToString(), Session("hocode").ToString())
+                a = a.Replace("[Hospital Name]", objhosit.HospitalName.ToString())
+                a = a.Replace("[HospitalAddress]", objhosit.HospitalAddress1.ToString() + "," _
+                                              + objhosit.HospitalAddress2.ToString() + "," _
+                                              + objhosit.HospitalAddress3.ToString() + "," _
+                                              + objhosit.HospitalAddress4.ToString())
+                a = a.Replace("[Patient Id]", dtcnbillview.Rows(0)("PT_NO").ToString())
+                a = a.Replace("[PatientName]", StrConv(dtadmitted.Rows(0)("ptc_ptname").ToString(), VbStrConv.ProperCase))
+                a = a.Replace("[Doctor]", StrConv(dtcnbillview.Rows(0)("doc_name").ToString(), VbStrConv.ProperCase))
+                reportSource.AppendLine("        <table id='tblproList' style='width:100%;'>")
+                reportSource.AppendLine("    <thead>")
+                reportSource.AppendLine("      <tr style='background-color :#4FCDFF ;height:5px;' >")
+                reportSource.AppendLine("        <th align='left' style='width:5%;color:white;'>Sl#</th>")
+                reportSource.AppendLine("        <th  align='left' style='width:15%;color:white;'>Item Description</th>")
+                reportSource.AppendLine("        <th  align='left' style='width:25%;color:white;'>Quantity</th>")
+                reportSource.AppendLine("        <th  align='left' style='width:25%;color:white;'>Bill Total</th>")
+                reportSource.AppendLine("      </tr>")
+                reportSource.AppendLine("     </thead>")
+                reportSource.AppendLine("     <tbody >")
+                Dim vwSCBiledetail As New DataView(dtcnbillview)
+                Dim dtSCBiledate As DataTable = vwSCBiledetail.ToTable(True, New String() {"CMD_DATE"})
+                Dim dtSCBiledatedetail As DataTable = vwSCBiledetail.ToTable(True, New String() {"CM_NO", "CMD_DATE"})
+                vwSCBiledetail.Sort = "CMD_DATE,CM_NO"
+                Dim iscount As Integer = 0
+                Dim itemtotal As String = ""
+                Dim grandTotal As Double = 0.0
+                For Each rowSalesDate As DataRow In dtSCBiledate.Select
+                    For Each rowSalesno As DataRow In dtSCBiledatedetail.Select("[CMD_DATE]='" & rowSalesDate("CMD_DATE") & "'")
+                        For Each rowSalesdetail As DataRow In dtcnbillview.Select("[CM_NO]='" & rowSalesno("CM_NO") & "' AND [CMD_DATE]='" & rowSalesDate("CMD_DATE") & "'")
+                            If iscount = 0 Then
+                                reportSource.AppendLine("<tr style='background-color:#DCDCDC;width:100%;font-weight: 800;'> ")
+                                reportSource.AppendLine("<td style='width:10%;text-align:left;'>Bill No : " & rowSalesdetail("CM_NO") & "</td>")
+                                reportSource.AppendLine("<td style='width:5%;'>&nbsp;</td>")
+                                reportSource.AppendLine("<td style='width:80%;text-align:left;' colspan='3' class='billdateclass'>Bill Date : " & rowSalesdetail("CMD_DATE") & "</td>")
+                                reportSource.AppendLine("</tr>")
+                                iscount = 1
+                            End If
+                            iCount = iCount + 1
+                            reportSource.AppendLine("<tr>")
+                            reportSource.AppendLine("<td style='width:5%;text-align:left;'>" & iCount & "</td>")
+                            reportSource.AppendLine("<td style='width:45%;text-align:left;'>" & rowSalesdetail("FIC_DESC") & "</td>")
+                            reportSource.AppendLine("<td style='width:25%;text-align:left;'>" & rowSalesdetail("CDN_QTY") & "</td>")
+                            reportSource.AppendLine("<td style='width:25%;text-align:left;'></td>")
+                            reportSource.AppendLine("</tr>")
+                            itemtotal = rowSalesdetail("CMN_GROSS")
+                        Next
+                    Next
+                    reportSource.AppendLine("<tr style='background-color:rgba(220, 220, 220, 0.68);width:100%;font-weight: 800;'> ")
+                    reportSource.AppendLine("<td style='width:90%;text-align:left;' colspan='3'></td>")
+                    reportSource.AppendLine("<td style='width:100%;text-align:left;' colspan='1'>" + FormatNumber(itemtotal, Convert.ToInt32(decimalCount)) + "</td>")
+                    reportSource.AppendLine("</tr>")
+                    reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
+                    iscount = 0
+                    grandTotal = grandTotal + Convert.ToDecimal(itemtotal)
+                Next
+                reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
+                reportSource.AppendLine("<tr style='width:100%;font-weight: 800;'> ")
+                reportSource.AppendLine("<td style='width:90%;text-align:right;' colspan='3'><label style='margin-right:5%;'>Total Amount</label></td>")
+                reportSource.AppendLine("<td style='width:100%;text-align:left;' colspan='1'>" + FormatNumber(grandTotal, Convert.ToInt32(decimalCount)) + "</td>")
+                reportSource.AppendLine("</tr>")
+                reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:2px;background-color: #989898;' colspan='4'></td></tr>")
+
+
+                reportSource.AppendLine("        </tbody></table>")
+                a = a.Replace("[item List]", reportSource.ToString())
+                a = a.Replace("[PrintDate]", DateTime.Today)
+                a = a.Replace("[UserName]", Session("UserName").ToString())
+                a = a.Replace("[counter]", StrConv(Session("CounterName").ToString(), VbStrConv.ProperCase))
+                a = a.Replace("[user]", Session("UserName").ToString())
+                PrintAreaDiv.InnerHtml = a
+            End If
+
+        Catch ex As Exception
+            _genfun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+        End Try
+
+    End Function
+
+End Class
