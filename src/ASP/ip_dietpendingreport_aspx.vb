@@ -5,6 +5,7 @@ Imports System.Web.UI.HtmlControls
 Namespace ASP
     Public Class ip_dietpendingreport_aspx
         Inherits Global.IP_dietPendingReport
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __stringResource As Object
@@ -14,7 +15,6 @@ Namespace ASP
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/IP/dietPendingReport.aspx"
             If Not __initialized Then
-                __stringResource = Me.ReadStringResource()
                 Dim dependencies As String() = New String() {"~/IP/dietPendingReport.aspx", "~/IP/dietPendingReport.aspx.vb"}
                 __fileDependencies = GetWrappedFileDependencies(dependencies)
                 __initialized = True
@@ -97,7 +97,7 @@ Namespace ASP
             parameterContainer.Controls(4).RenderControl(__w)
             __w.Write(vbCrLf & "    <script type=""text/javascript"">" & vbCrLf & "        $(document).ready(function () {" & vbCrLf & "            //////////////Close dialogbox /////////////////////" & vbCrLf & "            $('body').on('click', '#imgbtnclose,#btnDialogClose', '', function () {" & vbCrLf & "                if ('")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("Page")))
-            Me.WriteUTF8ResourceString(__w, 0, 1323, True)
+            __w.Write("' != '') {" & vbCrLf & "                    window.history.back();" & vbCrLf & "                } else {" & vbCrLf & "                    window.close();" & vbCrLf & "                }" & vbCrLf & "            });" & vbCrLf & "            $('#btnPrint').click(function () {" & vbCrLf & "                window.print();" & vbCrLf & "                return false;" & vbCrLf & "            });" & vbCrLf & "        });" & vbCrLf & "    </script>" & vbCrLf)
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>
@@ -131,7 +131,7 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    <div>" & vbCrLf & "        <div class=""TitleDisplay"">"))
             titleSpan = __BuildControlspTitle()
             parser.AddParsedSubObject(titleSpan)
-            parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(1323, 650, True))
+            parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            <img id=""imgbtnclose"" src=""../img/close.png"" alt=""Close"" title=""Close"" />" & vbCrLf & "        </div>" & vbCrLf & "        <div class=""ReportArea"">" & vbCrLf & "            <div class=""ButtonBar"">" & vbCrLf & "                <input type=""button"" id=""btnPrint"" value=""Print"" class=""button"" />" & vbCrLf & "                <input type=""button"" id=""btnDialogClose"" value=""Close"" class=""button"" />" & vbCrLf & "            </div>" & vbCrLf & "            "))
             printDiv = __BuildControlPrintAreaDiv()
             parser.AddParsedSubObject(printDiv)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        </div>" & vbCrLf & "    </div>" & vbCrLf & "    "))
@@ -156,7 +156,6 @@ Namespace ASP
         <System.Diagnostics.DebuggerNonUserCode()>
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
-            Me.SetStringResourcePointer(__stringResource, 0)
             __BuildControlTree(Me)
             AddWrappedFileDependencies(__fileDependencies)
             Request.ValidateInput()
