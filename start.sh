@@ -16,11 +16,11 @@ fi
 npm install --no-audit --no-fund --silent
 dotnet build src/App.vbproj -nologo -v q
 
-pg_ctlcluster 15 main start 2>/dev/null || true
+pg_ctlcluster 15 main start >/dev/null 2>&1 || true
 sql() { su postgres -c "psql -qtAc \"$1\""; }
 [ "$(sql "SELECT 1 FROM pg_roles WHERE rolname = 'ipdiet'")" = 1 ] || sql "CREATE ROLE ipdiet LOGIN PASSWORD 'ipdiet'"
 [ "$(sql "SELECT 1 FROM pg_database WHERE datname = 'ipdiet'")" = 1 ] || sql "CREATE DATABASE ipdiet OWNER ipdiet"
-PGPASSWORD=ipdiet psql -q -h 127.0.0.1 -U ipdiet ipdiet -f db/schema.sql
+PGPASSWORD=ipdiet PGOPTIONS="-c client_min_messages=warning" psql -q -h 127.0.0.1 -U ipdiet ipdiet -f db/schema.sql
 
 mkdir -p "$RUN"
 [ -f "$RUN/nginx.pid" ] && kill "$(cat "$RUN/nginx.pid")" 2>/dev/null || true

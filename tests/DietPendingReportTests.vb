@@ -7,14 +7,18 @@ Imports Xunit
 
 ' Runs against the site that start.sh serves, each test with its own rows (keys starting with 0T).
 Public Class DietPendingReportTests
+    Implements IDisposable
+
     Const Site As String = "http://127.0.0.1:8090"
     Const Db As String = "Host=127.0.0.1;Database=ipdiet;Username=ipdiet;Password=ipdiet"
 
+    Const Cleanup As String = "DELETE FROM canteen_detail WHERE cm_no IN (SELECT cm_no FROM canteen_master WHERE ip_no LIKE '0T%');" &
+        "DELETE FROM canteen_master WHERE ip_no LIKE '0T%'; DELETE FROM ip_admission WHERE ip_no LIKE '0T%';" &
+        "DELETE FROM patient WHERE ho_code LIKE '0T%'; DELETE FROM hospital WHERE ho_code LIKE '0T%';" &
+        "DELETE FROM doctor WHERE doc_code LIKE '0T%'; DELETE FROM food_item WHERE fic_code LIKE '0T%';"
+
     Public Sub New()
-        Sql("DELETE FROM canteen_detail WHERE cm_no IN (SELECT cm_no FROM canteen_master WHERE ip_no LIKE '0T%');" &
-            "DELETE FROM canteen_master WHERE ip_no LIKE '0T%'; DELETE FROM ip_admission WHERE ip_no LIKE '0T%';" &
-            "DELETE FROM patient WHERE ho_code LIKE '0T%'; DELETE FROM hospital WHERE ho_code LIKE '0T%';" &
-            "DELETE FROM doctor WHERE doc_code LIKE '0T%'; DELETE FROM food_item WHERE fic_code LIKE '0T%';" &
+        Sql(Cleanup &
             "INSERT INTO hospital VALUES ('0T1', 'Test Hospital', 'Ward 1', 'Main Road', 'Springfield', '12345', 3), ('0T2', 'Other Hospital', '', '', '', '', 2);" &
             "INSERT INTO patient VALUES ('0T1', '0TP1', 'john SMITH'), ('0T2', '0TP1', 'someone else');" &
             "INSERT INTO doctor VALUES ('0TD1', 'dr ANNA lee');" &
@@ -22,6 +26,10 @@ Public Class DietPendingReportTests
             "INSERT INTO food_item VALUES ('0TF1', 'Idli'), ('0TF2', 'Tea'), ('0TF3', 'Rice'), ('0TF4', 'Coffee');" &
             "INSERT INTO canteen_master VALUES (900001, '0TIP1', '2026-12-02', 80), (900002, '0TIP1', '2026-12-01', 120.5), (900003, '0TIP2', '2026-12-01', 9);" &
             "INSERT INTO canteen_detail (cm_no, fic_code, cdn_qty) VALUES (900001, '0TF3', 1.5), (900002, '0TF1', 2), (900002, '0TF2', 1), (900003, '0TF4', 1);")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sql(Cleanup)
     End Sub
 
     Private Shared Sub Sql(ByVal text As String)
