@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Http
-Imports System.Text.RegularExpressions
 Imports Npgsql
 Imports Xunit
 
