@@ -63,9 +63,9 @@ Public Class IP_dietPendingReport
                                               + objhosit.HospitalAddress2.ToString() + "," _
                                               + objhosit.HospitalAddress3.ToString() + "," _
                                               + objhosit.HospitalAddress4.ToString())
-                a = a.Replace("[Patient Id]", dtcnbillview.Rows(0)("PT_NO").ToString())
-                a = a.Replace("[PatientName]", StrConv(dtadmitted.Rows(0)("ptc_ptname").ToString(), VbStrConv.ProperCase))
-                a = a.Replace("[Doctor]", StrConv(dtcnbillview.Rows(0)("doc_name").ToString(), VbStrConv.ProperCase))
+                a = a.Replace("[Patient Id]", Server.HtmlEncode(dtcnbillview.Rows(0)("PT_NO").ToString()))
+                a = a.Replace("[PatientName]", Server.HtmlEncode(StrConv(dtadmitted.Rows(0)("ptc_ptname").ToString(), VbStrConv.ProperCase)))
+                a = a.Replace("[Doctor]", Server.HtmlEncode(StrConv(dtcnbillview.Rows(0)("doc_name").ToString(), VbStrConv.ProperCase)))
                 reportSource.AppendLine("        <table id='tblproList' style='width:100%;'>")
                 reportSource.AppendLine("    <thead>")
                 reportSource.AppendLine("      <tr style='background-color :#4FCDFF ;height:5px;' >")
@@ -81,7 +81,7 @@ Public Class IP_dietPendingReport
                 Dim dtSCBiledatedetail As DataTable = vwSCBiledetail.ToTable(True, New String() {"CM_NO", "CMD_DATE"})
                 vwSCBiledetail.Sort = "CMD_DATE,CM_NO"
                 Dim iscount As Integer = 0
-                Dim itemtotal As String = ""
+                Dim itemtotal As Decimal = 0
                 Dim grandTotal As Double = 0.0
                 For Each rowSalesDate As DataRow In dtSCBiledate.Select
                     For Each rowSalesno As DataRow In dtSCBiledatedetail.Select("[CMD_DATE]='" & rowSalesDate("CMD_DATE") & "'")
@@ -93,16 +93,17 @@ Public Class IP_dietPendingReport
                                 reportSource.AppendLine("<td style='width:80%;text-align:left;' colspan='3' class='billdateclass'>Bill Date : " & rowSalesdetail("CMD_DATE") & "</td>")
                                 reportSource.AppendLine("</tr>")
                                 iscount = 1
+                                itemtotal = itemtotal + Convert.ToDecimal(rowSalesdetail("CMN_GROSS"))
                             End If
                             iCount = iCount + 1
                             reportSource.AppendLine("<tr>")
                             reportSource.AppendLine("<td style='width:5%;text-align:left;'>" & iCount & "</td>")
-                            reportSource.AppendLine("<td style='width:45%;text-align:left;'>" & rowSalesdetail("FIC_DESC") & "</td>")
+                            reportSource.AppendLine("<td style='width:45%;text-align:left;'>" & Server.HtmlEncode(rowSalesdetail("FIC_DESC").ToString()) & "</td>")
                             reportSource.AppendLine("<td style='width:25%;text-align:left;'>" & rowSalesdetail("CDN_QTY") & "</td>")
                             reportSource.AppendLine("<td style='width:25%;text-align:left;'></td>")
                             reportSource.AppendLine("</tr>")
-                            itemtotal = rowSalesdetail("CMN_GROSS")
                         Next
+                        iscount = 0
                     Next
                     reportSource.AppendLine("<tr style='background-color:rgba(220, 220, 220, 0.68);width:100%;font-weight: 800;'> ")
                     reportSource.AppendLine("<td style='width:90%;text-align:left;' colspan='3'></td>")
@@ -111,6 +112,7 @@ Public Class IP_dietPendingReport
                     reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
                     iscount = 0
                     grandTotal = grandTotal + Convert.ToDecimal(itemtotal)
+                    itemtotal = 0
                 Next
                 reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
                 reportSource.AppendLine("<tr style='width:100%;font-weight: 800;'> ")
@@ -131,6 +133,7 @@ Public Class IP_dietPendingReport
 
         Catch ex As Exception
             _genfun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            PrintAreaDiv.InnerText = "The report could not be prepared."
         End Try
 
     End Function

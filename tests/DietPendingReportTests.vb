@@ -22,9 +22,9 @@ Public Class DietPendingReportTests
             "INSERT INTO patient VALUES ('0T1', '0TP1', 'john SMITH'), ('0T2', '0TP1', 'someone else');" &
             "INSERT INTO doctor VALUES ('0TD1', 'dr ANNA lee');" &
             "INSERT INTO ip_admission VALUES ('0TIP1', '0T1', '0TP1', '0TD1'), ('0TIP2', '0T1', '0TP1', '0TD1'), ('0TIP3', '0T1', '0TP1', '0TD1');" &
-            "INSERT INTO food_item VALUES ('0TF1', 'Idli'), ('0TF2', 'Tea'), ('0TF3', 'Rice'), ('0TF4', 'Coffee');" &
-            "INSERT INTO canteen_master VALUES (900001, '0TIP1', '2026-12-02', 80), (900002, '0TIP1', '2026-12-01', 120.5), (900003, '0TIP2', '2026-12-01', 9);" &
-            "INSERT INTO canteen_detail (cm_no, fic_code, cdn_qty) VALUES (900001, '0TF3', 1.5), (900002, '0TF1', 2), (900002, '0TF2', 1), (900003, '0TF4', 1);")
+            "INSERT INTO food_item VALUES ('0TF1', 'Idli'), ('0TF2', 'Tea'), ('0TF3', 'Rice'), ('0TF4', 'Coffee'), ('0TF5', 'Milk <200ml>');" &
+            "INSERT INTO canteen_master VALUES (900001, '0TIP1', '2026-12-02', 80), (900002, '0TIP1', '2026-12-01', 120.5), (900003, '0TIP2', '2026-12-01', 9), (900004, '0TIP1', '2026-12-02', 15);" &
+            "INSERT INTO canteen_detail (cm_no, fic_code, cdn_qty) VALUES (900001, '0TF3', 1.5), (900002, '0TF1', 2), (900002, '0TF2', 1), (900003, '0TF4', 1), (900004, '0TF5', 1);")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -65,7 +65,8 @@ Public Class DietPendingReportTests
         Assert.DoesNotContain("Someone Else", page)
         Assert.Matches("Bill No : 900002</td>[\s\S]*" & Item(1, "Idli", "2") & "[\s\S]*" & Item(2, "Tea", "1") &
                        "[\s\S]*>120.500</td>[\s\S]*Bill No : 900001</td>[\s\S]*" & Item(3, "Rice", "1.5") &
-                       "[\s\S]*>80.000</td>[\s\S]*Total Amount[\s\S]*>200.500</td>", page)
+                       "[\s\S]*Bill No : 900004</td>[\s\S]*" & Item(4, "Milk &lt;200ml&gt;", "1") &
+                       "[\s\S]*>95.000</td>[\s\S]*Total Amount[\s\S]*>215.500</td>", page)
         Assert.Matches("Bill Date : [0-9/.-]+</td>", page)
         Assert.DoesNotContain("Coffee", page)
         Assert.Contains("nurse1", page)
@@ -79,11 +80,11 @@ Public Class DietPendingReportTests
     End Sub
 
     <Fact>
-    Public Sub FailureWithoutSignInIsLogged()
+    Public Sub FailureWithoutSignInIsLoggedAndShown()
         Dim log As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "Log", "ErrorLog.txt")
         Dim before As Long = If(File.Exists(log), New FileInfo(log).Length, 0)
         Dim page As String = Report("0TIP1", False)
-        Assert.Matches("<div id=""PrintAreaDiv"" style=""display:block"">\s*</div>", page)
+        Assert.Matches("<div id=""PrintAreaDiv"" style=""display:block"">The report could not be prepared.</div>", page)
         Dim added As String = File.ReadAllText(log).Substring(CInt(before))
         Assert.Contains("Method : PrintDietReport", added)
         Assert.Contains("/IP/dietPendingReport.aspx?IpNo=0TIP1", added)
