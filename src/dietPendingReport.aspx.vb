@@ -29,7 +29,7 @@ Public Class IP_dietPendingReport
 
     Public Function PrintDietReport()
         Dim dtcnbillview As New DataTable
-        Dim a As String = ""
+        Dim reportHtml As String = ""
         Dim iCount As Integer = 0
 
         Dim objipAdmissionBLL As New Domain.IPAdmissionBLL
@@ -51,21 +51,21 @@ Public Class IP_dietPendingReport
             Dim f As New FileInfo(strPath & "DietPendingReport.htm")
             Dim s As StreamReader
             s = f.OpenText()
-            a = Server.HtmlDecode(s.ReadToEnd())
+            reportHtml = Server.HtmlDecode(s.ReadToEnd())
             s.Close()
 
             dtcnbillview = objipAdmissionBLL.ipCanteenBillDetails(Request("IpNo"))
             Dim dtadmitted As DataTable
             If dtcnbillview.Rows.Count > 0 Then
                 dtadmitted = objipAdmissionBLL.GetPatientInfo(dtcnbillview.Rows(0)("PT_NO").ToString(), Session("hocode").ToString())
-                a = a.Replace("[Hospital Name]", objhosit.HospitalName.ToString())
-                a = a.Replace("[HospitalAddress]", objhosit.HospitalAddress1.ToString() + "," _
+                reportHtml = reportHtml.Replace("[Hospital Name]", objhosit.HospitalName.ToString())
+                reportHtml = reportHtml.Replace("[HospitalAddress]", objhosit.HospitalAddress1.ToString() + "," _
                                               + objhosit.HospitalAddress2.ToString() + "," _
                                               + objhosit.HospitalAddress3.ToString() + "," _
                                               + objhosit.HospitalAddress4.ToString())
-                a = a.Replace("[Patient Id]", Server.HtmlEncode(dtcnbillview.Rows(0)("PT_NO").ToString()))
-                a = a.Replace("[PatientName]", Server.HtmlEncode(StrConv(dtadmitted.Rows(0)("ptc_ptname").ToString(), VbStrConv.ProperCase)))
-                a = a.Replace("[Doctor]", Server.HtmlEncode(StrConv(dtcnbillview.Rows(0)("doc_name").ToString(), VbStrConv.ProperCase)))
+                reportHtml = reportHtml.Replace("[Patient Id]", Server.HtmlEncode(dtcnbillview.Rows(0)("PT_NO").ToString()))
+                reportHtml = reportHtml.Replace("[PatientName]", Server.HtmlEncode(StrConv(dtadmitted.Rows(0)("ptc_ptname").ToString(), VbStrConv.ProperCase)))
+                reportHtml = reportHtml.Replace("[Doctor]", Server.HtmlEncode(StrConv(dtcnbillview.Rows(0)("doc_name").ToString(), VbStrConv.ProperCase)))
                 reportSource.AppendLine("        <table id='tblproList' style='width:100%;'>")
                 reportSource.AppendLine("    <thead>")
                 reportSource.AppendLine("      <tr style='background-color :#4FCDFF ;height:5px;' >")
@@ -123,12 +123,12 @@ Public Class IP_dietPendingReport
 
 
                 reportSource.AppendLine("        </tbody></table>")
-                a = a.Replace("[item List]", reportSource.ToString())
-                a = a.Replace("[PrintDate]", DateTime.Today)
-                a = a.Replace("[UserName]", Session("UserName").ToString())
-                a = a.Replace("[counter]", StrConv(Session("CounterName").ToString(), VbStrConv.ProperCase))
-                a = a.Replace("[user]", Session("UserName").ToString())
-                PrintAreaDiv.InnerHtml = a
+                reportHtml = reportHtml.Replace("[item List]", reportSource.ToString())
+                reportHtml = reportHtml.Replace("[PrintDate]", DateTime.Today)
+                reportHtml = reportHtml.Replace("[UserName]", Session("UserName").ToString())
+                reportHtml = reportHtml.Replace("[counter]", StrConv(Session("CounterName").ToString(), VbStrConv.ProperCase))
+                reportHtml = reportHtml.Replace("[user]", Session("UserName").ToString())
+                PrintAreaDiv.InnerHtml = reportHtml
             End If
 
         Catch ex As Exception
