@@ -35,7 +35,6 @@ Public Class IP_dietPendingReport
         Dim objipAdmissionBLL As New Domain.IPAdmissionBLL
 
         Dim reportSource As StringBuilder = New StringBuilder()
-        Dim grpSubTotal As Double = 0.0
         reportSource.Append("")
 
         Dim objhosit As New HospitalDto
@@ -111,7 +110,7 @@ Public Class IP_dietPendingReport
                     reportSource.AppendLine("</tr>")
                     reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
                     iscount = 0
-                    grandTotal = grandTotal + Convert.ToDecimal(itemtotal)
+                    grandTotal = grandTotal + itemtotal
                     itemtotal = 0
                 Next
                 reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")

@@ -8,7 +8,6 @@ Namespace ASP
         Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
-        Private Shared __stringResource As Object
         Private Shared __fileDependencies As Object
 
         <System.Diagnostics.DebuggerNonUserCode()>
