@@ -109,7 +109,6 @@ Public Class IP_dietPendingReport
                     reportSource.AppendLine("<td style='width:100%;text-align:left;' colspan='1'>" + FormatNumber(itemtotal, Convert.ToInt32(decimalCount)) + "</td>")
                     reportSource.AppendLine("</tr>")
                     reportSource.AppendLine("<tr style='width:100%;'><td style='width:100%;text-align:left;height:1px;background-color: #989898;' colspan='4'></td></tr>")
-                    iscount = 0
                     grandTotal = grandTotal + itemtotal
                     itemtotal = 0
                 Next
